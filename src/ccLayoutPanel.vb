@@ -1,0 +1,24 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' A TableLayoutPanel whose layout can be held back while many cells change. BeginUpdate and
+''' EndUpdate calls nest; the layout runs once when the outermost EndUpdate is reached.
+''' </summary>
+<DesignerCategory("")>
+Public Class ccLayoutPanel
+    Inherits TableLayoutPanel
+
+    Public Sub New()
+        ' Painting into a back buffer keeps the many cells from flickering.
+        DoubleBuffered = True
+    End Sub
+
+    Public Sub BeginUpdate()
+        SuspendLayout()
+    End Sub
+
+    Public Sub EndUpdate()
+        ResumeLayout(True)
+    End Sub
+
+End Class
