@@ -57,6 +57,21 @@ Namespace My
             End Set
         End Property
 
+        ''' <summary>
+        ''' Path of the installer that the start-up update check looks at; empty for no check.
+        ''' </summary>
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("")>
+        Public Property UpdateSource() As String
+            Get
+                Return CType(Me("UpdateSource"), String)
+            End Get
+            Set(value As String)
+                Me("UpdateSource") = value
+            End Set
+        End Property
+
     End Class
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),
