@@ -349,7 +349,10 @@ Public Class ccNumBox
     Protected Overrides Sub OnValidated(e As EventArgs)
         MyBase.OnValidated(e)
 
-        m_ErrProv.SetError(Me, String.Empty)
+        ' Clear removes the one error that this box's provider holds. Unlike SetError, it creates
+        ' nothing for a box that never had one, where Mono adds an icon window to the parent and
+        ' lays it out again: slow for the whole table, which closing the form validates.
+        m_ErrProv.Clear()
 
         ' Rechtsverschieben der Zahl, wenn Vorkommastellen links frei
         PreDecimalRightShift()

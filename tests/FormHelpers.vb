@@ -1,16 +1,22 @@
+Imports System.Collections.ObjectModel
 Imports System.Reflection
 
 ' Windows Forms objects are tied to one thread, so the tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Makes the main form as the program does and reaches its private fields and methods.
+''' Makes the main form as the program does, reaches its private members, and types and clicks
+''' as a user does.
 ''' </summary>
 Friend Module FormHelpers
 
-    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
 
-    Function ShowMainForm() As ObteVexPolarForm
+    ''' <summary>
+    ''' Shows the main form, started with the given command line.
+    ''' </summary>
+    Function ShowMainForm(ParamArray CommandLine() As String) As ObteVexPolarForm
+        SetProperty(MeltaBex.My.MyProject.Application, "InternalCommandLine", New ReadOnlyCollection(Of String)(CommandLine))
         Dim Form As New ObteVexPolarForm()
         Form.Show()
         Application.DoEvents()
@@ -25,6 +31,11 @@ Friend Module FormHelpers
         Target.GetType().GetField(Name, Members).SetValue(Target, Value)
     End Sub
 
+    Sub SetProperty(Target As Object, Name As String, Value As Object)
+        Dim Prop = Target.GetType().GetProperty(Name, Members)
+        Prop.SetValue(Target, Value)
+    End Sub
+
     Function CallMethod(Target As Object, Name As String, ParamArray Args() As Object) As Object
         Return Target.GetType().GetMethod(Name, Members).Invoke(Target, Args)
     End Function
@@ -34,6 +45,66 @@ Friend Module FormHelpers
     ''' </summary>
     Function Cell(Form As ObteVexPolarForm, Column As Integer, Row As Integer) As ccNumBox
         Return CType(Form.lpPolarData.GetControlFromPosition(Column, Row), ccNumBox)
+    End Function
+
+    ''' <summary>
+    ''' Sends each key to the box as the message loop does.
+    ''' </summary>
+    Sub Press(Box As ccNumBox, ParamArray Keys() As Keys)
+        For Each Key In Keys
+            Dim Msg = Message.Create(Box.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
+            Box.PreProcessMessage(Msg)
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Focuses a table cell, types the keys into it and presses Enter to move on.
+    ''' </summary>
+    Sub TypeIntoCell(Form As ObteVexPolarForm, Column As Integer, Row As Integer, ParamArray Keys() As Keys)
+        Dim Box = Cell(Form, Column, Row)
+        Box.Focus()
+        Application.DoEvents()
+        Press(Box, Keys)
+        Press(Box, Windows.Forms.Keys.Enter)
+    End Sub
+
+    Function AllControls(Parent As Control) As IEnumerable(Of Control)
+        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ''' <summary>
+    ''' Runs Action. Each modal dialog that it opens is answered in turn by the next of Answers.
+    ''' Returns, for each dialog, the message that MsgBox showed in it, or its caption.
+    ''' </summary>
+    Function AnswerDialogs(Action As Action, ParamArray Answers() As Action(Of Form)) As List(Of String)
+        Dim Seen As New List(Of String)
+        Using Tick As New Timer With {.Interval = 100}
+            AddHandler Tick.Tick, Sub()
+                                      Dim Dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                      If Dialog Is Nothing OrElse Seen.Count >= Answers.Length Then Return
+                                      Seen.Add(If(CStr(GetType(MsgBox).GetField("m_Text", Members).GetValue(Nothing)), Dialog.Text))
+                                      Answers(Seen.Count - 1)(Dialog)
+                                  End Sub
+            Tick.Start()
+            Action()
+        End Using
+        Return Seen
+    End Function
+
+    ''' <summary>
+    ''' Answers a dialog with the button of that text; in a file dialog, first types the file name
+    ''' and picks the file type.
+    ''' </summary>
+    Function Answer(ButtonText As String, Optional FileName As String = Nothing, Optional FileType As Integer = 0) As Action(Of Form)
+        Return Sub(Dialog)
+                   If FileName IsNot Nothing Then
+                       Dim Boxes = AllControls(Dialog).OfType(Of ComboBox)()
+                       Boxes.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = FileType
+                       Boxes.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+                   End If
+                   AllControls(Dialog).OfType(Of Button)().First(Function(b) b.Visible AndAlso b.Text.Replace("&", "") = ButtonText).PerformClick()
+               End Sub
     End Function
 
 End Module
