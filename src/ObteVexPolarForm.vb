@@ -1132,6 +1132,11 @@ Public Class ObteVexPolarForm
             ' matches the screen at the control's client size.
             Dim Bmp As New Bitmap(MyControl.ClientRectangle.Width, MyControl.ClientRectangle.Height)
             MyControl.DrawToBitmap(Bmp, MyControl.ClientRectangle)
+            ' Mono's DrawToBitmap paints the control alone, so its children are painted over it,
+            ' each in its own place.
+            For Each Child As Control In MyControl.Controls
+                Child.DrawToBitmap(Bmp, Child.Bounds)
+            Next
             Return Bmp
         End If
     End Function

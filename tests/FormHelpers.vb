@@ -69,6 +69,34 @@ Friend Module FormHelpers
         Press(Box, Windows.Forms.Keys.Enter)
     End Sub
 
+    ''' <summary>
+    ''' A distinct speed for every cell of a test file.
+    ''' </summary>
+    Function Speed(TwsIndex As Integer, TwaIndex As Integer, Optional Offset As Double = 0) As Double
+        Return Math.Round(TwaIndex * 2 + TwsIndex / 10 + Offset, 1)
+    End Function
+
+    ''' <summary>
+    ''' Writes a polar file in the program's format: a header with the flags, then one line per TWA.
+    ''' </summary>
+    Function PolarFile(Extension As String, Flags As String, Optional Offset As Double = 0, Optional Rows As Integer = 24) As String
+        Dim FilePath = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & Extension)
+        Dim Lines As New List(Of String) From {"TWA/TWS" & Flags & vbTab & String.Join(vbTab, AppConstants.TWS)}
+        For Twa = 0 To Rows - 1
+            Lines.Add(AppConstants.TWA(Twa) & vbTab & String.Join(vbTab, Enumerable.Range(0, 17).Select(Function(Tws) Speed(Tws, Twa, Offset).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
+        Next
+        IO.File.WriteAllLines(FilePath, Lines)
+        Return FilePath
+    End Function
+
+    Function PolarData(Form As ObteVexPolarForm) As Double(,)
+        Return GetField(Of Double(,))(Form, "m_PolarData")
+    End Function
+
+    Function TempName() As String
+        Return IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName().Replace(".", ""))
+    End Function
+
     Function AllControls(Parent As Control) As IEnumerable(Of Control)
         Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function

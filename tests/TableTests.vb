@@ -7,34 +7,6 @@ Public Class TableTests
 
     Private Shared ReadOnly Separator As Keys = CultureManager.DecimalSeparatorKey
 
-    ''' <summary>
-    ''' A distinct speed for every cell of a test file.
-    ''' </summary>
-    Private Shared Function Speed(TwsIndex As Integer, TwaIndex As Integer, Optional Offset As Double = 0) As Double
-        Return Math.Round(TwaIndex * 2 + TwsIndex / 10 + Offset, 1)
-    End Function
-
-    ''' <summary>
-    ''' Writes a polar file in the program's format: a header with the flags, then one line per TWA.
-    ''' </summary>
-    Private Shared Function PolarFile(Extension As String, Flags As String, Optional Offset As Double = 0, Optional Rows As Integer = 24) As String
-        Dim FilePath = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & Extension)
-        Dim Lines As New List(Of String) From {"TWA/TWS" & Flags & vbTab & String.Join(vbTab, AppConstants.TWS)}
-        For Twa = 0 To Rows - 1
-            Lines.Add(AppConstants.TWA(Twa) & vbTab & String.Join(vbTab, Enumerable.Range(0, 17).Select(Function(Tws) Speed(Tws, Twa, Offset).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
-        Next
-        File.WriteAllLines(FilePath, Lines)
-        Return FilePath
-    End Function
-
-    Private Shared Function PolarData(Form As ObteVexPolarForm) As Double(,)
-        Return GetField(Of Double(,))(Form, "m_PolarData")
-    End Function
-
-    Private Shared Function TempName() As String
-        Return Path.Combine(Path.GetTempPath(), Path.GetRandomFileName().Replace(".", ""))
-    End Function
-
     <Fact>
     Sub StartLoadsTheFileNamedOnTheCommandLine()
         Dim FilePath = PolarFile(".sgpf", ">")
