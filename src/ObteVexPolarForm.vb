@@ -131,7 +131,7 @@ Public Class ObteVexPolarForm
                 ' keeps the form open.
                 Case DialogResult.Yes
                     'Yes, save file
-                    btnSave_1.PerformClick()
+                    btnSave_Click(btnSave_1, EventArgs.Empty)
                 Case DialogResult.Cancel
                     'Cancel, do not quit
                     e.Cancel = True
@@ -188,7 +188,7 @@ Public Class ObteVexPolarForm
                 ' After Yes the open continues whether or not the save went through.
                 Case DialogResult.Yes
                     'Save file now
-                    btnSave_1.PerformClick()
+                    btnSave_Click(btnSave_1, EventArgs.Empty)
                 Case DialogResult.Cancel
                     'Do not quit
                     Exit Sub

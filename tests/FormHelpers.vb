@@ -82,9 +82,7 @@ Friend Module FormHelpers
     Function PolarFile(Extension As String, Flags As String, Optional Offset As Double = 0, Optional Rows As Integer = 24) As String
         Dim FilePath = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & Extension)
         Dim Lines As New List(Of String) From {"TWA/TWS" & Flags & vbTab & String.Join(vbTab, AppConstants.TWS)}
-        For Twa = 0 To Rows - 1
-            Lines.Add(AppConstants.TWA(Twa) & vbTab & String.Join(vbTab, Enumerable.Range(0, 17).Select(Function(Tws) Speed(Tws, Twa, Offset).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
-        Next
+        Lines.AddRange(Enumerable.Range(0, Rows).Select(Function(Twa) AppConstants.TWA(Twa) & vbTab & String.Join(vbTab, Enumerable.Range(0, 17).Select(Function(Tws) Speed(Tws, Twa, Offset).ToString("0.0", Globalization.CultureInfo.InvariantCulture)))))
         IO.File.WriteAllLines(FilePath, Lines)
         Return FilePath
     End Function
@@ -95,6 +93,21 @@ Friend Module FormHelpers
 
     Function TempName() As String
         Return IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName().Replace(".", ""))
+    End Function
+
+    ''' <summary>
+    ''' A focused number box set up as the polar table sets its boxes up, with a text box after it.
+    ''' </summary>
+    Function FocusedBox(Number As Double?, Optional MaxValue As Double = 99.9) As ccNumBox
+        Dim Form As New Form
+        Dim Box As New ccNumBox With {.HasSign = False, .MaxValue = MaxValue, .MinValue = 0, .PostDecimalDigits = 1, .PreDecimalDigits = 2, .TextAlign = HorizontalAlignment.Center}
+        Form.Controls.Add(Box)
+        Form.Controls.Add(New TextBox With {.Top = 30})
+        Box.Number = Number
+        Form.Show()
+        Box.Focus()
+        Application.DoEvents()
+        Return Box
     End Function
 
     Function AllControls(Parent As Control) As IEnumerable(Of Control)

@@ -3,21 +3,6 @@
 ''' </summary>
 Public Class NumBoxTests
 
-    ''' <summary>
-    ''' A focused number box set up as the polar table sets its boxes up, with a text box after it.
-    ''' </summary>
-    Private Shared Function FocusedBox(Number As Double?, Optional MaxValue As Double = 99.9) As ccNumBox
-        Dim Form As New Form
-        Dim Box As New ccNumBox With {.HasSign = False, .MaxValue = MaxValue, .MinValue = 0, .PostDecimalDigits = 1, .PreDecimalDigits = 2, .TextAlign = HorizontalAlignment.Center}
-        Form.Controls.Add(Box)
-        Form.Controls.Add(New TextBox With {.Top = 30})
-        Box.Number = Number
-        Form.Show()
-        Box.Focus()
-        Application.DoEvents()
-        Return Box
-    End Function
-
     <Fact>
     Sub TypingIntoAnEmptyBoxShiftsAtTheSeparatorAndEnterMovesOn()
         Dim Box = FocusedBox(Nothing)
@@ -81,6 +66,54 @@ Public Class NumBoxTests
         Using Form = Box.FindForm()
             Press(Box, Keys.D5)
             Assert.Equal(5, Box.Number.Value, 5)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub NumberAndDisplayFollowTheRangeSignUnitAndDigits()
+        Using Form As New Form
+            Dim Box As New ccNumBox With {.TextAlign = HorizontalAlignment.Right}
+            Form.Controls.Add(Box)
+            Form.Controls.Add(New TextBox With {.Top = 30})
+            Form.Show()
+            Dim Changes = 0
+            AddHandler Box.NumberChanged, Sub() Changes += 1
+            Box.Number = 12.346
+            Assert.Equal("+12.35 ", Box.Text)
+            Box.Number = 120
+            Assert.Null(Box.Number)
+            Assert.Equal(2, Changes)
+            Box.Number = 0
+            Assert.Equal("± 0.00 ", Box.Text)
+            Box.Number = -0.0
+            Assert.Equal("- 0.00 ", Box.Text)
+            Box.Number = -5
+            Box.HasSign = False
+            Assert.Equal(5, Box.Number.Value, 5)
+            Box.UnitText = "kn"
+            Assert.Equal(" 5.00 kn ", Box.Text)
+            Box.HasSpace = False
+            Box.ShowLeadingZeros = True
+            Assert.Equal("05.00kn ", Box.Text)
+            Box.Number = 12
+            Box.PreDecimalDigits = 1
+            Assert.Equal("#.##kn ", Box.Text)
+            Assert.Null(Box.Number)
+            Assert.True(Box.IsInputError)
+            Box.Enabled = False
+            Assert.False(Box.IsInputError)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub ErrorMessageShowsTheIconUntilTheBoxIsValidated()
+        Dim Box = FocusedBox(5)
+        Using Form = Box.FindForm()
+            Box.ErrorMessage = "Too fast"
+            Dim Provider = GetField(Of ErrorProvider)(Box, "m_ErrProv")
+            Assert.Equal("Too fast", Provider.GetError(Box))
+            Press(Box, Keys.Enter)
+            Assert.Equal(String.Empty, Provider.GetError(Box))
         End Using
     End Sub
 

@@ -3,6 +3,14 @@ Imports System.IO
 Imports Microsoft.VisualBasic.ApplicationServices
 
 Public Class StartupTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' No update stays found for the tests that follow, whose forms would offer it on closing.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        MeltaBex.My.GlobalVariables.UpdatePath = String.Empty
+    End Sub
 
     ''' <summary>
     ''' Raises the program's Startup event as the application framework does at start.

@@ -174,6 +174,21 @@ Public Class TableTests
     End Sub
 
     <Fact>
+    Sub TitleMarksFollowTheFileNameAndTheEdits()
+        Using Form = ShowMainForm()
+            Form.chkTWAExtrapolation.Checked = False
+            Assert.DoesNotContain("[", Form.Text)
+            CallMethod(Form, "SetHeader", False)
+            Assert.EndsWith("  -  " & MeltaBex.My.Resources.NewPolar & " [not saved]", Form.Text)
+            SetField(Form, "m_PolarFileName", "/tmp/boat.sgpf")
+            CallMethod(Form, "SetHeader", True)
+            Assert.EndsWith("  -  boat [saved]", Form.Text)
+            Form.chkTWAExtrapolation.Checked = True
+            Assert.EndsWith("  -  boat [not saved]", Form.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Sub ShortFilesLoadTheirRowsAndMalformedOnesStopAtTheBadLine()
         Using Form = ShowMainForm()
             SetField(Form, "m_PolarFileName", PolarFile(".pol", "", Rows:=3))
