@@ -8,11 +8,6 @@ Imports System.ComponentModel
 Public Class ccLayoutPanel
     Inherits TableLayoutPanel
 
-    Public Sub New()
-        ' Painting into a back buffer keeps the many cells from flickering.
-        DoubleBuffered = True
-    End Sub
-
     Public Sub BeginUpdate()
         SuspendLayout()
     End Sub
