@@ -141,7 +141,7 @@ Public Class ObteVexPolarForm
         End If
         MyBase.OnFormClosing(e)
         ' Show dialog box to update the app
-        If Not String.IsNullOrEmpty(My.GlobalVariables.UpdatePath) Then
+        If Not e.Cancel AndAlso Not String.IsNullOrEmpty(My.GlobalVariables.UpdatePath) Then
             ' The update prompt runs after the base handler. The form is hidden first, so only the
             ' dialog remains on screen.
             Me.Visible = False

@@ -58,6 +58,11 @@ Public Class InfoAndCloseTests
             Dim Form = ShowMainForm()
             Assert.Equal({MeltaBex.My.Application.Info.AssemblyName}, AnswerDialogs(AddressOf Form.Close, Answer("No")))
             Form = ShowMainForm()
+            TypeIntoCell(Form, 2, 20, Keys.Home, Keys.D9)
+            Assert.Equal({MeltaBex.My.Resources.SaveError}, AnswerDialogs(AddressOf Form.Close, Answer("Cancel"), Answer("No")))
+            Assert.True(Form.Visible AndAlso Not Form.IsDisposed)
+            Assert.Equal({MeltaBex.My.Resources.SaveError, MeltaBex.My.Application.Info.AssemblyName}, AnswerDialogs(AddressOf Form.Close, Answer("No"), Answer("No")))
+            Form = ShowMainForm()
             AnswerDialogs(AddressOf Form.Close, Answer("Yes"))
             Assert.True(SpinWait.SpinUntil(Function() File.Exists(Installed), 5000))
         Finally
