@@ -313,7 +313,9 @@ Public Class ObteVexPolarForm
             PolarPlotRectangle.Height = CInt(HeaderBox.Width * 0.45)
             PolarPlotRectangle.X = CInt(HeaderBox.Right - PolarPlotRectangle.Width - 1)
             PolarPlotRectangle.Y = CInt(HeaderBox.Bottom - PolarPlotRectangle.Height - 1)
-            e.Graphics.DrawImage(Screenshot(lblPolarPlot_2), PolarPlotRectangle)
+            Using PlotShot = Screenshot(lblPolarPlot_2)
+                e.Graphics.DrawImage(PlotShot, PolarPlotRectangle)
+            End Using
             lblPolarPlot_2.BorderStyle = BorderStyle.FixedSingle
             lblPolarPlot_2.BackColor = SystemColors.ControlDark
             lblPolarPlot_2.Invalidate()
@@ -327,7 +329,9 @@ Public Class ObteVexPolarForm
             ' Height follows the panel's aspect ratio: a 1200 x 500 panel drawn 650 wide is 271
             ' high.
             PolarDataRectangle.Height = CInt(lpPolarData.Height / lpPolarData.Width * PolarDataRectangle.Width)
-            e.Graphics.DrawImage(Screenshot(lpPolarData), PolarDataRectangle)
+            Using DataShot = Screenshot(lpPolarData)
+                e.Graphics.DrawImage(DataShot, PolarDataRectangle)
+            End Using
             'add a small border around the Polar Data Table
             Dim PolarDataBorder As Rectangle = New Rectangle()
             PolarDataBorder.X = PolarDataRectangle.X - 1
@@ -343,8 +347,9 @@ Public Class ObteVexPolarForm
             LogoRectangle.Width = CInt(HeaderBox.Width * 0.05)
             LogoRectangle.Height = CInt(HeaderBox.Width * 0.05)
             LogoRectangle.X = CInt(HeaderBox.Right - LogoRectangle.Width)
-            Dim LogoIcon As New Icon(My.Resources.ObteVexNew, 256, 256)
-            e.Graphics.DrawImage(LogoIcon.ToBitmap(), LogoRectangle)
+            Using LogoIcon As New Icon(My.Resources.ObteVexNew, 256, 256), LogoBitmap As Bitmap = LogoIcon.ToBitmap()
+                e.Graphics.DrawImage(LogoBitmap, LogoRectangle)
+            End Using
 
             'Draw Key
             Dim KeyRectangle As Rectangle = New Rectangle 'bounds for lblKey
@@ -358,7 +363,9 @@ Public Class ObteVexPolarForm
             ' lblKey_Paint draws no background, so BackColor decides the captured background;
             ' SystemColors.Control is restored afterwards.
             lblKey_2.BackColor = Color.White
-            e.Graphics.DrawImage(Screenshot(lblKey_2), KeyRectangle)
+            Using KeyShot = Screenshot(lblKey_2)
+                e.Graphics.DrawImage(KeyShot, KeyRectangle)
+            End Using
             lblKey_2.BackColor = SystemColors.Control
             Me.ResumeLayout()
 
@@ -506,7 +513,7 @@ Public Class ObteVexPolarForm
                                                               lblPolarPlot_2.ClientRectangle.Y,
                                                               lblPolarPlot_2.ClientRectangle.Width - 2,
                                                               lblPolarPlot_2.ClientRectangle.Height - 2)
-            .FillEllipse(New SolidBrush(SystemColors.Control), EllipseRectangle)
+            .FillEllipse(SystemBrushes.Control, EllipseRectangle)
             .DrawEllipse(SystemPens.ControlDark, EllipseRectangle)
             'draw axes and text labels
             Using p As New Pen(Color.Silver, 0.15F) With {.DashStyle = System.Drawing.Drawing2D.DashStyle.Dot}
@@ -545,7 +552,7 @@ Public Class ObteVexPolarForm
                         ' A label is drawn only where it stays inside the plot: the top one below
                         ' the top edge, the bottom one above the bottom edge.
                         If TopLabelRect.Y > 0F Then
-                            .FillRectangle(New SolidBrush(SystemColors.Control), TopLabelRect)
+                            .FillRectangle(SystemBrushes.Control, TopLabelRect)
                             .DrawString(strVal, LabelFont, b, TopLabelRect)
                         End If
                         'print value on y-axis at bottom
@@ -555,7 +562,7 @@ Public Class ObteVexPolarForm
                             BottomLabelRect.Size = New SizeF(BottomLabelRect.Width - 1, BottomLabelRect.Height - 1)
                         End If
                         If BottomLabelRect.Bottom < lblPolarPlot_2.Height Then
-                            .FillRectangle(New SolidBrush(SystemColors.Control), BottomLabelRect)
+                            .FillRectangle(SystemBrushes.Control, BottomLabelRect)
                             .DrawString(strVal, LabelFont, b, BottomLabelRect, LabelFormat)
                         End If
                     End Using ' b As SolidBrush
@@ -572,7 +579,8 @@ Public Class ObteVexPolarForm
                 e.Graphics.DrawPath(PenData, m_ListOfPath.Item(count - m_PlotStartIndex))
             End Using
         Next
-
+        LabelFont.Dispose()
+        LabelFormat.Dispose()
     End Sub
 
     ''' <summary>
@@ -638,7 +646,10 @@ Public Class ObteVexPolarForm
             rectMaxVMGup.Y += 30
             rectMaxVMGdown.Y += 30
         Next
-
+        sf.Dispose()
+        fBody.Dispose()
+        fFont.Dispose()
+        myBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -647,12 +658,13 @@ Public Class ObteVexPolarForm
     Private Sub Logo_Paint(sender As Object, e As PaintEventArgs) Handles lblLogo_3.Paint
         e.Graphics.InterpolationMode = InterpolationMode.High
         'Convert icon to bitmap and resize to logo to label height
-        Dim LogoBitmap As Bitmap = New Icon(My.Resources.ObteVexNew, 256, 256).ToBitmap()
-        ' Scales the bitmap to the label height, keeping its aspect ratio, and centres it
-        ' horizontally: a square bitmap in a 100 px high label is 100 px wide.
-        Dim LogoWidth As Single = CSng(LogoBitmap.Width * lblLogo_3.Height / LogoBitmap.Height)
-        Dim LogoLocation As New PointF((lblLogo_3.Width - LogoWidth) / 2.0F, 0F)
-        e.Graphics.DrawImage(LogoBitmap, New RectangleF(LogoLocation, New SizeF(LogoWidth, lblLogo_3.Height)))
+        Using LogoIcon As New Icon(My.Resources.ObteVexNew, 256, 256), LogoBitmap As Bitmap = LogoIcon.ToBitmap()
+            ' Scales the bitmap to the label height, keeping its aspect ratio, and centres it
+            ' horizontally: a square bitmap in a 100 px high label is 100 px wide.
+            Dim LogoWidth As Single = CSng(LogoBitmap.Width * lblLogo_3.Height / LogoBitmap.Height)
+            Dim LogoLocation As New PointF((lblLogo_3.Width - LogoWidth) / 2.0F, 0F)
+            e.Graphics.DrawImage(LogoBitmap, New RectangleF(LogoLocation, New SizeF(LogoWidth, lblLogo_3.Height)))
+        End Using
     End Sub
 
     ''' <summary>
@@ -847,6 +859,7 @@ Public Class ObteVexPolarForm
         'Create GraphicsPath object from displayed wind speeds
         Using Gr As Graphics = lblPolarPlot_2.CreateGraphics
             With Gr
+                m_ListOfPath.ForEach(Sub(OldPath) OldPath.Dispose())
                 m_ListOfPath.Clear()
                 .SmoothingMode = SmoothingMode.HighQuality
                 .InterpolationMode = InterpolationMode.HighQualityBicubic

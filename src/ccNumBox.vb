@@ -186,7 +186,7 @@ Public Class ccNumBox
         End Get
         Set(value As Integer)
             m_PostDecimalDigits = Math.Abs(value)
-            m_HasSeparator = value > 0
+            m_HasSeparator = m_PostDecimalDigits > 0
             SetMaskParams()
             SetText(KeyDown:=False)
         End Set
@@ -497,7 +497,7 @@ Public Class ccNumBox
         ' A digit that makes the value leave the range is moved one place to the right while the
         ' next integer place is still a prompt. Example: MaxValue 20, mask "+__" with 5 typed in
         ' the first place reads as 50, becomes 5, and the cursor moves on.
-        While (value < m_MinValue OrElse value > m_MaxValue) AndAlso (posCursor < m_MaskStartIndex + m_SignLength + m_PreDecimalDigits - 1 AndAlso txt(posCursor + 1) = m_PromptChar)
+        While (value < m_MinValue OrElse value > m_MaxValue) AndAlso (posCursor < m_MaskStartIndex + m_SignLength + m_PreDecimalDigits - 1 AndAlso txt(posCursor - m_MaskStartIndex + 1) = m_PromptChar)
             Dim val = Math.Truncate(value)
             ' Dropping the last integer digit keeps the fraction; rounding strips binary noise
             ' from value - val.

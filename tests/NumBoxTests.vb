@@ -66,6 +66,12 @@ Public Class NumBoxTests
         Using Form = Box.FindForm()
             Press(Box, Keys.D5)
             Assert.Equal(5, Box.Number.Value, 5)
+            Box.TextAlign = HorizontalAlignment.Left
+            Box.Number = Nothing
+            Form.Controls(1).Focus()
+            Box.Focus()
+            Press(Box, Keys.Home, Keys.D7)
+            Assert.Equal(7, Box.Number.Value, 5)
         End Using
     End Sub
 
