@@ -91,11 +91,11 @@ Public Class ObteVexPolarForm
         MyBase.OnShown(e)
         If My.Application.CommandLineArgs.Count > 0 Then
             'Try to retrieve filename from command line arguments
-            Dim Arguments As String = My.Application.CommandLineArgs.First().Trim()
+            Dim FileName As String = My.Application.CommandLineArgs.First().Trim()
             'If File exists with an appropriate extension...
-            If IO.File.Exists(Arguments) AndAlso (Arguments.EndsWith(".pol") Or Arguments.EndsWith(".sgpf")) Then
+            If IO.File.Exists(FileName) AndAlso (FileName.EndsWith(".pol") Or FileName.EndsWith(".sgpf")) Then
                 'Try to open and read text file
-                m_PolarFileName = Arguments
+                m_PolarFileName = FileName
                 If OpenAndLoadFile(False) Then
                     'Show data in tab1
                     ShowPolarData()
@@ -453,7 +453,7 @@ Public Class ObteVexPolarForm
     ''' <summary>
     ''' Checked change event procedure for 'chkTWAExtrapolation' &amp; 'chkTWSExtrapolation' controls.
     ''' </summary>
-    Private Sub rbtchk_CheckedChanged(sender As Object, e As EventArgs) Handles chkTWAExtrapolation.CheckedChanged, chkTWSExtrapolation.CheckedChanged
+    Private Sub chkExtrapolation_CheckedChanged(sender As Object, e As EventArgs) Handles chkTWAExtrapolation.CheckedChanged, chkTWSExtrapolation.CheckedChanged
         Dim Control As CheckBox = CType(sender, CheckBox)
         'See "Best Practices for Using Windows Forms" in the MSDN library
         Control.TabStop = False
@@ -519,15 +519,15 @@ Public Class ObteVexPolarForm
             Using p As New Pen(Color.Silver, 0.15F) With {.DashStyle = System.Drawing.Drawing2D.DashStyle.Dot}
                 ' Spokes every 30 degrees run from 0.3 kn out to a radius of m_OffsetX, half the
                 ' plot width.
-                Dim y As Single = 0.3F * m_Scale
-                Dim x As Single = m_OffsetX
+                Dim InnerRadius As Single = 0.3F * m_Scale
+                Dim OuterRadius As Single = m_OffsetX
                 For angle As Integer = 1 To 12
                     Dim rad As Double = 30.0 * angle / (180.0 / Math.PI) ' 360/12 = 30 degrees
-                    Dim mydY As Single = y * CSng(Math.Sin(rad))
-                    Dim mydX As Single = y * CSng(Math.Cos(rad))
-                    Dim myxdY As Single = x * CSng(Math.Sin(rad))
-                    Dim myxdX As Single = x * CSng(Math.Cos(rad))
-                    .DrawLine(p, New PointF(m_OffsetX + mydY, m_OffsetY - mydX), New PointF(m_OffsetX + myxdY, m_OffsetY - myxdX))
+                    Dim InnerDX As Single = InnerRadius * CSng(Math.Sin(rad))
+                    Dim InnerDY As Single = InnerRadius * CSng(Math.Cos(rad))
+                    Dim OuterDX As Single = OuterRadius * CSng(Math.Sin(rad))
+                    Dim OuterDY As Single = OuterRadius * CSng(Math.Cos(rad))
+                    .DrawLine(p, New PointF(m_OffsetX + InnerDX, m_OffsetY - InnerDY), New PointF(m_OffsetX + OuterDX, m_OffsetY - OuterDY))
                 Next angle
                 'draw bands
                 Dim iValue As Integer = CInt(Math.Ceiling(m_MaxValue))
@@ -572,8 +572,8 @@ Public Class ObteVexPolarForm
         'draw polars
         For count As Integer = m_PlotStartIndex To m_PlotEndIndex
             'Create pen
-            Dim ColorIndex As Color = AppConstants.AppColorScheme(count Mod AppConstants.AppColorScheme.Count - 1)
-            Using PenData As New Pen(ColorIndex, 0.75)
+            Dim CurveColor As Color = AppConstants.AppColorScheme(count Mod AppConstants.AppColorScheme.Count - 1)
+            Using PenData As New Pen(CurveColor, 0.75)
                 ' m_ListOfPath holds exactly one path per plotted speed, in plot order.
                 ' CalcPaintData must therefore run after any change of range and before a repaint.
                 e.Graphics.DrawPath(PenData, m_ListOfPath.Item(count - m_PlotStartIndex))
@@ -590,40 +590,40 @@ Public Class ObteVexPolarForm
         Dim sf As New StringFormat With {.Alignment = StringAlignment.Center,
                                          .LineAlignment = StringAlignment.Center}
         Dim fBody As New Font(Font, FontStyle.Regular)
-        Dim fFont As New Font(Font, FontStyle.Bold)
+        Dim fBold As New Font(Font, FontStyle.Bold)
         Dim myBrush As SolidBrush = New SolidBrush(ForeColor)
         Dim penWidth As Single = 2.6
         ' Offset centres the 2.6-wide sample line in a text row: font height 15 gives (15 - 2.6) /
         ' 2 + 0.5 = 6.7.
-        Dim fHeight As Single = fFont.GetHeight(e.Graphics)
+        Dim fHeight As Single = fBold.GetHeight(e.Graphics)
         'Calculate offset that represents width of line from plot
         Dim Offset As Single = (fHeight - penWidth) / 2 + 0.5
 
         'draw Wind Speed labels header
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
         Dim rect As RectangleF = New RectangleF With {.X = 10, .Y = 0, .Height = fHeight, .Width = 50}
-        e.Graphics.DrawString("TWS", fFont, myBrush, rect, sf)
+        e.Graphics.DrawString("TWS", fBold, myBrush, rect, sf)
         ' Data rows put the TWS text 10 px further right, leaving 0 to 20 px for the line sample.
         rect.X = 20
 
         'draw max VMG upwind labels
         Dim rectMaxVMGup As RectangleF = New RectangleF With {.X = 80, .Y = 0, .Height = fHeight, .Width = 90}
-        e.Graphics.DrawString("max VMG ↑", fFont, myBrush, rectMaxVMGup, sf)
+        e.Graphics.DrawString("max VMG ↑", fBold, myBrush, rectMaxVMGup, sf)
 
         'draw max VMG downwind labels
         Dim rectMaxVMGdown As RectangleF = New RectangleF With {.X = 175, .Y = 0, .Height = fHeight, .Width = 90}
-        e.Graphics.DrawString("max VMG ↓", fFont, myBrush, rectMaxVMGdown, sf)
+        e.Graphics.DrawString("max VMG ↓", fBold, myBrush, rectMaxVMGdown, sf)
 
         'Draw strings
         rect.Y += 25
         rectMaxVMGup.Y += 25
         rectMaxVMGdown.Y += 25
         For count As Integer = m_PlotStartIndex To m_PlotEndIndex
-            Dim ColorIndex As Color = AppConstants.AppColorScheme(count Mod AppConstants.AppColorScheme.Count - 1)
-            Using PenKey As New Pen(ColorIndex, penWidth)
+            Dim CurveColor As Color = AppConstants.AppColorScheme(count Mod AppConstants.AppColorScheme.Count - 1)
+            Using PenKey As New Pen(CurveColor, penWidth)
                 e.Graphics.DrawLine(PenKey, New PointF(0, rect.Y + Offset), New PointF(20, rect.Y + Offset))
             End Using
-            e.Graphics.DrawString(AppConstants.TWS(count).ToString("0 kn"), fFont, myBrush, rect, sf)
+            e.Graphics.DrawString(AppConstants.TWS(count).ToString("0 kn"), fBold, myBrush, rect, sf)
 
             ' Upwind values show only for angles from 10 to 80 degrees and a VMG of at least 0.1
             ' kn. The centre fallback from CalcPaintData gives 0, which shows as ----.
@@ -648,7 +648,7 @@ Public Class ObteVexPolarForm
         Next
         sf.Dispose()
         fBody.Dispose()
-        fFont.Dispose()
+        fBold.Dispose()
         myBrush.Dispose()
     End Sub
 
@@ -848,8 +848,8 @@ Public Class ObteVexPolarForm
         For i As Integer = m_PlotStartIndex To m_PlotEndIndex
             ' Values below 4, including the -0.00001 placeholders, never set the scale. TWA index
             ' 0 is left out.
-            For JP As Integer = 1 To m_PolarData.GetUpperBound(1)
-                If m_PolarData(i, JP) > m_MaxValue Then m_MaxValue = m_PolarData(i, JP)
+            For j As Integer = 1 To m_PolarData.GetUpperBound(1)
+                If m_PolarData(i, j) > m_MaxValue Then m_MaxValue = m_PolarData(i, j)
             Next
         Next
         'Adjust maxValue
@@ -868,15 +868,15 @@ Public Class ObteVexPolarForm
                     ' left half in reverse, sharing slot n-1. With 24 TWAs that is 47 points, with
                     ' index 23 in the middle.
                     Dim path() As PointF = New PointF(AppConstants.TWA.Length * 2 - 2) {}
-                    For JP As Integer = 0 To AppConstants.TWA.Length - 1
+                    For j As Integer = 0 To AppConstants.TWA.Length - 1
                         ' TWA is measured clockwise from straight up, so sine gives the x offset
                         ' and cosine the upward y offset. Example: 6 kn at TWA 90 with scale 20
                         ' lands 120 px right of centre.
-                        path(JP) = New PointF(m_OffsetX + m_Scale * CSng(Me.m_PolarData(count, JP) * Me.m_Sine(JP)), m_OffsetY - Me.m_Scale * CSng(Me.m_PolarData(count, JP) * Me.m_Cosine(JP)))
+                        path(j) = New PointF(m_OffsetX + m_Scale * CSng(Me.m_PolarData(count, j) * Me.m_Sine(j)), m_OffsetY - Me.m_Scale * CSng(Me.m_PolarData(count, j) * Me.m_Cosine(j)))
                         ' Mirror across the vertical axis. For the last TWA this writes the shared
                         ' middle slot, so the mirrored point replaces the right-hand one; the two
                         ' coincide only when that TWA's sine is 0.
-                        path(path.Length - 1 - JP) = New PointF(m_OffsetX - m_Scale * CSng(Me.m_PolarData(count, JP) * m_Sine(JP)), path(JP).Y)
+                        path(path.Length - 1 - j) = New PointF(m_OffsetX - m_Scale * CSng(Me.m_PolarData(count, j) * m_Sine(j)), path(j).Y)
                     Next
                     Dim gPath As New GraphicsPath()
                     gPath.AddCurve(path, CSng(0.4))
@@ -888,8 +888,8 @@ Public Class ObteVexPolarForm
                     ' its first half covers the right-hand side. The search starts at the centre,
                     ' so a curve that never leaves it gives angle 0 and speed 0, which the key
                     ' shows as ----.
-                    For It As Integer = 0 To (gPath.PathPoints.Length - 1) \ 2
-                        Dim PathPoint As PointF = gPath.PathPoints(It)
+                    For k As Integer = 0 To (gPath.PathPoints.Length - 1) \ 2
+                        Dim PathPoint As PointF = gPath.PathPoints(k)
                         ' Lowest on screen is the best downwind VMG, highest the best upwind;
                         ' ElseIf keeps one point from counting for both.
                         If PathPoint.Y > maxDownwind.Y Then
@@ -1128,7 +1128,7 @@ Public Class ObteVexPolarForm
             MainTitle &= Space(1) & "[" & My.Resources.notsaved & "]"
         End If
         ' The title is the only record of unsaved changes. OnFormClosing and ButtonOpen_Click look
-        ' for the notsaved text, and rbtchk_CheckedChanged looks for the bracket.
+        ' for the notsaved text, and chkExtrapolation_CheckedChanged looks for the bracket.
         Me.Text = MainTitle
     End Sub
 
@@ -1241,14 +1241,14 @@ Public Class ObteVexPolarForm
                 Next c
             Next r
             'Add labels for corners
-            For LabelName As Integer = 1 To 4
+            For Corner As Integer = 1 To 4
                 Dim CornerLabel As New Label With {
                 .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
                 .BackColor = SystemColors.ControlDark,
                 .Margin = New System.Windows.Forms.Padding(0),
                 .Size = New Size(60, 16)
             }
-                Select Case LabelName
+                Select Case Corner
                     Case 1 'top left corner
                         lpPolarData.Controls.Add(CornerLabel, 1, 1)
                     Case 2 'top right corner
