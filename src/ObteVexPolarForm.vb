@@ -311,8 +311,8 @@ Public Class ObteVexPolarForm
             ' A square 45% of the header width, anchored to the bottom right corner.
             PolarPlotRectangle.Width = CInt(HeaderBox.Width * 0.45)
             PolarPlotRectangle.Height = CInt(HeaderBox.Width * 0.45)
-            PolarPlotRectangle.X = CInt(HeaderBox.Right - PolarPlotRectangle.Width - 1)
-            PolarPlotRectangle.Y = CInt(HeaderBox.Bottom - PolarPlotRectangle.Height - 1)
+            PolarPlotRectangle.X = HeaderBox.Right - PolarPlotRectangle.Width - 1
+            PolarPlotRectangle.Y = HeaderBox.Bottom - PolarPlotRectangle.Height - 1
             Using PlotShot = Screenshot(lblPolarPlot_2)
                 e.Graphics.DrawImage(PlotShot, PolarPlotRectangle)
             End Using
@@ -346,7 +346,7 @@ Public Class ObteVexPolarForm
             ' A square 5% of the header width in the top right corner.
             LogoRectangle.Width = CInt(HeaderBox.Width * 0.05)
             LogoRectangle.Height = CInt(HeaderBox.Width * 0.05)
-            LogoRectangle.X = CInt(HeaderBox.Right - LogoRectangle.Width)
+            LogoRectangle.X = HeaderBox.Right - LogoRectangle.Width
             Using LogoIcon As New Icon(My.Resources.ObteVexNew, 256, 256), LogoBitmap As Bitmap = LogoIcon.ToBitmap()
                 e.Graphics.DrawImage(LogoBitmap, LogoRectangle)
             End Using
@@ -472,7 +472,7 @@ Public Class ObteVexPolarForm
     ''' Selected index change event procedure for 'cbxFrom_2' &amp; 'cbxTo_2'.
     ''' </summary>
     Private Sub cbxAll_2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbxTo_2.SelectedIndexChanged, cbxFrom_2.SelectedIndexChanged
-        If CType(sender, ComboBox).Name = cbxFrom_2.Name Then
+        If sender Is cbxFrom_2 Then
             Dim OldTWS As Object = cbxTo_2.SelectedItem
             cbxTo_2.Items.Clear()
             For TWS As Integer = cbxFrom_2.SelectedIndex + 1 To AppConstants.TWS.Length - 1
@@ -671,10 +671,9 @@ Public Class ObteVexPolarForm
     ''' LinkClicked event procedure for lblWWW.
     ''' </summary>
     Private Sub www_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lblWWW_3.LinkClicked
-        Dim link As System.Windows.Forms.LinkLabel = CType(sender, LinkLabel)
-        link.Links.Item(link.Links.IndexOf(e.Link)).Visited = True
+        e.Link.Visited = True
         Dim LinkData As String = e.Link.LinkData.ToString
-        If LinkData?.StartsWith("www") Then
+        If LinkData.StartsWith("www") Then
             'Open default web browser at specified web address
             Try
                 ' The host must answer a ping before the browser starts. A ping that throws falls
@@ -769,7 +768,7 @@ Public Class ObteVexPolarForm
                             End If
                         End If
                         'If the Column is TWS >= 35 kn then extrapolate for TWA's
-                        If j > 12 Then
+                        If j >= FirstExtendedColumnTWS Then
                             'If method is called by User change from One of the TWS wind Extrapolate option check box
                             'Then extrapolate based on TWS=35 kn value
                             If Sender Is Nothing OrElse Sender Is chkTWSExtrapolation Then
@@ -781,7 +780,7 @@ Public Class ObteVexPolarForm
                                     'Sx,y= max(S12,y)*ETWS(x-13,y-1)/100
                                     'Column is (j-1) and Row is (i-1) due to their offset, eg:  m_PolarData[j-1,i-1]
                                     'For m_PolarData[16,23] the 2 offsets -> m_Polar[(j-1,i-1)]=m_Polar[12-1,i-1]*ETWS[j-13,i-2]/100
-                                    m_PolarData(j - 1, i - 1) = Math.Round(m_PolarData(11, i - 1) * AppConstants.ExtraTWS(j - 13, i - 2) / 100, 1)
+                                    m_PolarData(j - 1, i - 1) = Math.Round(m_PolarData(11, i - 1) * AppConstants.ExtraTWS(j - FirstExtendedColumnTWS, i - 2) / 100, 1)
                                     NumBox.Number = m_PolarData(j - 1, i - 1)
                                     'If the check box is ticked then disable the Numeric Textbox Control
                                     NumBox.Enabled = False
@@ -879,7 +878,7 @@ Public Class ObteVexPolarForm
                         path(path.Length - 1 - j) = New PointF(m_OffsetX - m_Scale * CSng(Me.m_PolarData(count, j) * m_Sine(j)), path(j).Y)
                     Next
                     Dim gPath As New GraphicsPath()
-                    gPath.AddCurve(path, CSng(0.4))
+                    gPath.AddCurve(path, 0.4F)
                     m_ListOfPath.Add(gPath)
                     'Find maximum speed upwind & downwind and corresponding TWA's
                     Dim maxDownwind As New PointF(m_OffsetX, m_OffsetY)
@@ -1172,7 +1171,7 @@ Public Class ObteVexPolarForm
             'Label column header
             For col As Integer = 1 To AppConstants.TWS.Length - 1
                 HeaderLabel = New Label With {
-                    .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
+                    .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right,
                     .Font = New Font(Font, FontStyle.Bold),
                     .Margin = New System.Windows.Forms.Padding(0),
                     .Size = New Size(60, 16),
@@ -1184,7 +1183,7 @@ Public Class ObteVexPolarForm
                 lpPolarData.Controls.Add(HeaderLabel, col + 1, 1)
                 'Label column footer
                 HeaderLabel = New Label With {
-                    .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
+                    .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right,
                     .Font = New Font(Font, FontStyle.Bold),
                     .Margin = New System.Windows.Forms.Padding(0),
                     .Size = New Size(60, 16),
@@ -1196,7 +1195,7 @@ Public Class ObteVexPolarForm
             'Label row header
             For row As Integer = 1 To AppConstants.TWA.Length - 1
                 HeaderLabel = New Label With {
-                    .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
+                    .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right,
                     .Font = New Font(Font, FontStyle.Bold),
                     .Margin = New System.Windows.Forms.Padding(0),
                     .Size = New Size(60, 16),
@@ -1206,7 +1205,7 @@ Public Class ObteVexPolarForm
                 lpPolarData.Controls.Add(HeaderLabel, 1, row + 1)
                 'Label row footer
                 HeaderLabel = New Label With {
-                    .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
+                    .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right,
                     .Font = New Font(Font, FontStyle.Bold),
                     .Margin = New System.Windows.Forms.Padding(0),
                     .Size = New Size(60, 16),
@@ -1222,7 +1221,7 @@ Public Class ObteVexPolarForm
                     ' Boxes accept 0 to 99.9 with one decimal, the precision the extrapolation
                     ' rounds to.
                     NumberBox = New ccNumBox With {
-                        .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
+                        .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right,
                         .BorderStyle = BorderStyle.None,
                         .HasSign = False,
                         .Margin = New System.Windows.Forms.Padding(0),
@@ -1243,7 +1242,7 @@ Public Class ObteVexPolarForm
             'Add labels for corners
             For Corner As Integer = 1 To 4
                 Dim CornerLabel As New Label With {
-                .Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles),
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right,
                 .BackColor = SystemColors.ControlDark,
                 .Margin = New System.Windows.Forms.Padding(0),
                 .Size = New Size(60, 16)
