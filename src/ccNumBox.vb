@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.Windows.Forms
 
 ' NumEdit
 ' Die einzig gültigen Zeichen in NumEdit sind Ziffern, Vorzeichen und ein Dezimaltrennzeichen
@@ -527,7 +526,7 @@ Public Class ccNumBox
 
         Dim txt As String = CreateText()
 
-        Dim isMinusSet As Boolean
+        Dim hasPrompt As Boolean
         If KeyDown Then
             Dim txtChars() As Char = txt.ToCharArray()
 
@@ -536,13 +535,13 @@ Public Class ccNumBox
                 ' Places that the user cleared are shown as prompts, not as the zeros CreateText
                 ' produced.
                 If m_PromptCharIndex(k) Then
-                    isMinusSet = True
+                    hasPrompt = True
                     txtChars(m_MaskStartIndex + k) = m_PromptChar
                 End If
             Next
             txt = New String(txtChars)
             ' While any prompt place remains, the "±" of a zero value is shown as "+".
-            If isMinusSet Then txt = txt.Replace("±"c, "+"c)
+            If hasPrompt Then txt = txt.Replace("±"c, "+"c)
         End If
 
         ' Textzuweisung hebt die Markierung auf = SelectionStart = 0
