@@ -11,7 +11,7 @@ Public NotInheritable Class MsgBox
 
     Public Shared Function Show(Text As String, Optional Caption As String = "", Optional Buttons As MessageBoxButtons = MessageBoxButtons.OK, Optional Icon As MessageBoxIcon = MessageBoxIcon.None) As DialogResult
 
-        m_HookProcDelegate = AddressOf HookDelegate
+        m_HookProcDelegate = AddressOf HookProc
         m_Text = Text
         m_Caption = Caption
         ' The hook covers only the calling thread, where MessageBox.Show creates its dialog.
@@ -19,7 +19,7 @@ Public NotInheritable Class MsgBox
 
         Dim oRet = MessageBox.Show(Text, Caption, Buttons, Icon)
 
-        ' Also reached after HookDelegate has already unhooked, when m_Hook is zero.
+        ' Also reached after HookProc has already unhooked, when m_Hook is zero.
         Unhook()
 
         Return oRet
@@ -36,7 +36,7 @@ Public NotInheritable Class MsgBox
 
     End Sub
 
-    Private Shared Function HookDelegate(code As Integer, wParam As IntPtr, lParam As IntPtr) As IntPtr
+    Private Shared Function HookProc(code As Integer, wParam As IntPtr, lParam As IntPtr) As IntPtr
 
         ' Copied before Unhook clears m_Hook, so the next hook still gets the original handle.
         Dim hHook = m_Hook
