@@ -941,7 +941,7 @@ Public Class ObteVexPolarForm
     ''' <summary>
     ''' Allows the user to choose file name to open.
     ''' </summary>
-    ''' <returns>Retained filename if valid entry provided by user.</returns>
+    ''' <returns>True when the user chose a file, whose name m_PolarFileName then holds.</returns>
     Private Function GetFileNameToOpen() As Boolean
         Dim OpenFileDlg As New OpenFileDialog With {.CheckFileExists = True, .CheckPathExists = True,
                                                     .Filter = $"{My.Resources.ObteVexFile} (*.pol)|*.pol|{My.Resources.ObteVexFile} (*.sgpf)|*.sgpf"}
@@ -976,7 +976,7 @@ Public Class ObteVexPolarForm
     ''' <summary>
     ''' Allows the user to choose file name to save.
     ''' </summary>
-    ''' <returns>Retained filename if valid entry provided by user.</returns>
+    ''' <returns>True when the user chose a file, whose name m_PolarFileName then holds.</returns>
     Private Function GetFileNameToSave() As Boolean
         Dim SaveFileDlg As New SaveFileDialog With {.CheckFileExists = False, .CheckPathExists = True,
                                                     .Filter = $"{My.Resources.ObteVexFile} (*.pol)|*.pol|{My.Resources.ObteVexFile} (*.sgpf)|*.sgpf"}
