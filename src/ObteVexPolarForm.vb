@@ -1062,12 +1062,12 @@ Public Class ObteVexPolarForm
                 ' values.
                 szData = sr.ReadLine
                 'Split line of data into elements
-                Dim myArray() As String = szData.Replace(","c, "."c).Split(ControlChars.Tab)
+                Dim Fields() As String = szData.Replace(","c, "."c).Split(ControlChars.Tab)
                 For j As Integer = 0 To m_PolarData.GetUpperBound(0)
                     Dim value As Double
                     ' Field 0 is the TWA label, so TWS index j is field j + 1. A field that does
                     ' not parse keeps the earlier value.
-                    If Double.TryParse(myArray(j + 1), NumberStyles.Number, CultureInfo.CreateSpecificCulture("en-US"), value) Then
+                    If Double.TryParse(Fields(j + 1), NumberStyles.Number, CultureInfo.CreateSpecificCulture("en-US"), value) Then
                         Me.m_PolarData(j, i) = value
                     End If
                 Next j
